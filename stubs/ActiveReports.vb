@@ -266,7 +266,7 @@ Namespace DataDynamics.ActiveReports
                 End If
             Next
             subDraw(sec)
-            mblnBody = True
+            mblnBody = mblnBody OrElse sec.Height > 0
         End Sub
 
         Private Sub subDraw(sec As Section)

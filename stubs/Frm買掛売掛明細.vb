@@ -92,16 +92,16 @@ Namespace Frm買掛売掛明細
             MyBase.OnKeyDown(e)
         End Sub
 
-        Protected Overrides Sub OnLoad(e As EventArgs)
+        ''' <summary>Each time the form is shown it runs its query and closes itself.</summary>
+        Protected Overrides Sub OnVisibleChanged(e As EventArgs)
+            MyBase.OnVisibleChanged(e)
+            If Not Visible Then Exit Sub
             If gblnFrmDisp Then WindowState = FormWindowState.Normal
-            MyBase.OnLoad(e)
-        End Sub
-
-        Protected Overrides Sub OnShown(e As EventArgs)
-            MyBase.OnShown(e)
-            Refresh()
-            sub抽出()
-            Close()
+            BeginInvoke(New MethodInvoker(Sub()
+                                              Refresh()
+                                              sub抽出()
+                                              Close()
+                                          End Sub))
         End Sub
 
         ''' <summary>Builds the SELECT that the parameters ask for, with its values as parameters.</summary>
