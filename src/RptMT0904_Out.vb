@@ -523,11 +523,11 @@ Public Class RptMT0904_Out
                 Me.Fields("NYUKIN").Value = Format(mRow_Main("NYUKIN"), "###,###,##0")
                 mdecSum_Nyukin = mdecSum_Nyukin + CDec(mRow_Main("NYUKIN"))
 
-                ' Returns are added with their stored sign and payments are subtracted. Example:
-                ' opening 10,000, then a slip with URIAGE 3,000, HENPIN -500 and NYUKIN 2,000
-                ' prints 10,500. The next slip continues from 10,500 until another type 0 row
-                ' resets it.
-                mdecMae_Zan = mdecMae_Zan + CDec(mRow_Main("URIAGE")) + CDec(mRow_Main("HENPIN")) - CDec(mRow_Main("NYUKIN"))
+                ' Returns and payments arrive as positive amounts and are both subtracted, as in
+                ' the CSV. Example: opening 10,000, then a slip with URIAGE 3,000, HENPIN 500 and
+                ' NYUKIN 2,000 prints 10,500. The next slip continues from 10,500 until another
+                ' type 0 row resets it.
+                mdecMae_Zan = mdecMae_Zan + CDec(mRow_Main("URIAGE")) - CDec(mRow_Main("HENPIN")) - CDec(mRow_Main("NYUKIN"))
                 Me.Fields("ZAN").Value = Format(mdecMae_Zan, "###,###,##0")
                 Me.Fields("MEMO").Value = (mRow_Main("MEMO"))
 

@@ -477,8 +477,9 @@ Public Class mFrmMT0904
             .gudtチェックボックス項目Data(C_チェック1).mblnchkNm2_Chk = True
 
             ' The range form is the working screen. This form stays disabled and tiny, and closes
-            ' as soon as that dialog returns.
+            ' as soon as that dialog returns (enabled first: Mono ignores Close on a disabled form).
             .ShowDialog()
+            Me.Enabled = True
             Me.Close()
 
         End With
