@@ -321,6 +321,7 @@ Public Class mFrmMT0904
         mstrCommand = Command()
         'XMLから設定を取得します
         subXml_画面定義_Read()
+        If Me.IsDisposed Then Exit Sub      '画面定義ファイルが読めずに閉じた
 
         gobjSystm.subシステム_Clear_All()               'システムマスター
         gobjSystm.mudtSYSTM(0).mintKAISYA = gintIni会社
@@ -351,6 +352,7 @@ Public Class mFrmMT0904
     Private Sub FrmMT0904_Shown(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Shown
         Dim i As Integer
 
+        If Me.IsDisposed Then Exit Sub      '画面定義ファイルが読めずに閉じた
         With gFrmプリント範囲
             AddHandler .Frmプリント範囲_Out, AddressOf Me.gFrmプリント範囲_Out                      'プリント範囲 e
 
@@ -570,6 +572,7 @@ Public Class mFrmMT0904
                 End With
 
                 sr.Close()
+                Me.Enabled = True       'Mono ignores Close on a disabled form
                 Me.Close()
 
             End Try

@@ -319,13 +319,13 @@ Namespace DataDynamics.ActiveReports.Document
         ''' <summary>Bookmark texts with the index of their page.</summary>
         Public ReadOnly Bookmarks As New List(Of KeyValuePair(Of String, Integer))
 
-        ''' <summary>Draws page intPage on g at sngDpi pixels (or device units) an inch.</summary>
+        ''' <summary>Draws page intPage on g, whose page unit is 1 / sngDpi inch; fonts go in points.</summary>
         Public Sub DrawPage(g As Graphics, intPage As Integer, sngDpi As Single)
             For Each itm As PageItem In Pages(intPage).Items
                 Dim rct As New RectangleF(itm.X * sngDpi, itm.Y * sngDpi, itm.W * sngDpi, itm.H * sngDpi)
                 Select Case itm.Kind
                     Case 0
-                        Using fnt As New Font(FontName, itm.FontSize / 72.0F * sngDpi, If(itm.Bold, FontStyle.Bold, FontStyle.Regular), GraphicsUnit.Pixel),
+                        Using fnt As New Font(FontName, itm.FontSize, If(itm.Bold, FontStyle.Bold, FontStyle.Regular), GraphicsUnit.Point),
                               fmt As New StringFormat With {.Alignment = itm.Alignment, .LineAlignment = StringAlignment.Center, .FormatFlags = StringFormatFlags.NoWrap}
                             g.DrawString(itm.Text, fnt, Brushes.Black, rct, fmt)
                         End Using
@@ -347,8 +347,8 @@ Namespace DataDynamics.ActiveReports.Document
                 doc.DefaultPageSettings.Landscape = PageWidth > PageHeight
                 doc.OriginAtMargins = False
                 AddHandler doc.PrintPage, Sub(sender As Object, e As PrintPageEventArgs)
-                                              e.Graphics.PageUnit = GraphicsUnit.Display
-                                              DrawPage(e.Graphics, intPage, 100)
+                                              e.Graphics.PageUnit = GraphicsUnit.Point
+                                              DrawPage(e.Graphics, intPage, 72)
                                               intPage += 1
                                               e.HasMorePages = intPage < Pages.Count
                                           End Sub
