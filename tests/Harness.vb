@@ -14,6 +14,8 @@ Friend Module Harness
     Friend Class UiStep
         Friend Wait As Func(Of Boolean)
         Friend Run As Action
+        ''' <summary>Runs while an earlier step still waits in a modal dialog (it acts on that dialog).</summary>
+        Friend Nested As Boolean
     End Class
 
     Private ReadOnly mQueue As New BlockingCollection(Of Action)
@@ -50,7 +52,7 @@ Friend Module Harness
 
     ''' <summary>A step that waits until a form of type T is open, then acts on it.</summary>
     Friend Function OnForm(Of T As Form)(act As Action(Of T)) As UiStep
-        Return New UiStep With {.Wait = Function() FncOpen(Of T)() IsNot Nothing, .Run = Sub() act(FncOpen(Of T)())}
+        Return New UiStep With {.Wait = Function() FncOpen(Of T)() IsNot Nothing, .Run = Sub() act(FncOpen(Of T)()), .Nested = True}
     End Function
 
     Friend Function FncOpen(Of T As Form)() As T
@@ -59,7 +61,7 @@ Friend Module Harness
 
     ''' <summary>A step that closes the next message box and keeps its text.</summary>
     Friend Function CloseMessage() As UiStep
-        Return New UiStep With {.Wait = Function() FncMessageBox() IsNot Nothing,
+        Return New UiStep With {.Wait = Function() FncMessageBox() IsNot Nothing, .Nested = True,
                               .Run = Sub()
                                          Dim frm As Form = FncMessageBox()
                                          Messages.Add(CStr(frm.GetType.GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(frm)))
@@ -83,18 +85,28 @@ Friend Module Harness
                            Program = New mFrmMT0904
                            Dim queSteps As New Queue(Of UiStep)(steps)
                            queSteps.Enqueue(Act(Sub() Program.gFrmプリント範囲_Out(1)))
+                           Dim intBusy As Integer = 0
+                           ' Each step runs outside the tick, so that the timer goes on ticking while
+                           ' a step waits in a modal dialog.
                            AddHandler tmr.Tick, Sub()
                                                     If queSteps.Count = 0 OrElse gFrmプリント範囲 Is Nothing OrElse Not gFrmプリント範囲.Visible OrElse
-                                                       Not queSteps.Peek.Wait() Then Exit Sub
-                                                    Try
-                                                        queSteps.Dequeue.Run()
-                                                    Catch ex As Exception
-                                                        If errRun Is Nothing Then errRun = ex
-                                                        queSteps.Clear()
-                                                        For Each frm As Form In Application.OpenForms.Cast(Of Form).Reverse.ToList
-                                                            frm.Close()
-                                                        Next
-                                                    End Try
+                                                       Not queSteps.Peek.Wait() OrElse (intBusy > 0 AndAlso Not queSteps.Peek.Nested) Then Exit Sub
+                                                    Dim stpNow As UiStep = queSteps.Dequeue
+                                                    intBusy += 1
+                                                    Program.BeginInvoke(New MethodInvoker(
+                                                        Sub()
+                                                            Try
+                                                                stpNow.Run()
+                                                            Catch ex As Exception
+                                                                If errRun Is Nothing Then errRun = ex
+                                                                queSteps.Clear()
+                                                                For Each frm As Form In Application.OpenForms.Cast(Of Form).Reverse.ToList
+                                                                    frm.Close()
+                                                                Next
+                                                            Finally
+                                                                intBusy -= 1
+                                                            End Try
+                                                        End Sub))
                                                 End Sub
                            tmr.Start()
                            Application.Run(Program)
@@ -123,10 +135,85 @@ Friend Module Harness
         gdtbMain = New DataTable
     End Sub
 
-    ''' <summary>Types a range into an item's boxes.</summary>
-    Friend Sub subRange(txtFrom As TextBox, txtTo As TextBox, strFrom As String, strTo As String)
-        txtFrom.Text = strFrom
-        If txtTo IsNot Nothing Then txtTo.Text = strTo
+    ''' <summary>Clicks the range screen's button of key intKey (13 is Shift+F1, 17 Shift+F5).</summary>
+    Friend Sub subPress(intKey As Integer)
+        gFrmプリント範囲.CntFP.Controls.OfType(Of Button).Single(Function(btn) CInt(btn.Tag) = intKey).PerformClick()
     End Sub
+
+    ''' <summary>Presses Enter in an entry box.</summary>
+    Friend Sub subEnter(txt As TextBox)
+        GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(txt, {New KeyEventArgs(Keys.Enter)})
+    End Sub
+
+    ''' <summary>Fills the ranges and ticks the boxes as a user does before an output key.</summary>
+    Friend Function Ranges(strKyakuFrom As String, strKyakuTo As String, strDateFrom As String, strDateTo As String,
+                           Optional strMonth As String = "0", Optional strSime As String = "0",
+                           Optional blnItemTenpo As Boolean = True, Optional blnAllTenpo As Boolean = True,
+                           Optional blnItem As Boolean = True) As UiStep
+        Return Act(Sub()
+                       With gFrmプリント範囲
+                           .txt得意先From.Text = strKyakuFrom
+                           .txt得意先To.Text = strKyakuTo
+                           .txt日付From.Text = strDateFrom
+                           .txt日付To.Text = strDateTo
+                           .txt年月From.Text = strMonth
+                           .txtレポートFrom.Text = strSime
+                           .chk1_1.Checked = blnItemTenpo
+                           .chk1_2.Checked = blnAllTenpo
+                           .chk2_1.Checked = blnItem
+                       End With
+                   End Sub)
+    End Function
+
+    ''' <summary>Rows of the built ledger, as "TENPO KYAKUCD TYPE SDATE DENP KUBN KUBNNM JANNM URIAGE HENPIN NYUKIN ZAN".</summary>
+    Friend Function LedgerRows() As List(Of String)
+        Return gdtbMain.Rows.Cast(Of DataRow).Select(Function(row) String.Join(" ", {"TENPO", "KYAKUCD", "TYPE", "SDATE", "DENP", "KUBN", "KUBNNM",
+                                                          "JANNM", "URIAGE", "HENPIN", "NYUKIN", "ZAN"}.Select(Function(col) row(col).ToString))).ToList
+    End Function
+
+    ''' <summary>A step that, once the report form shows its pages, keeps their texts and closes it.</summary>
+    Friend Function ReadReport(lstPages As List(Of String)) As UiStep
+        Return New UiStep With {.Wait = Function() FncViewer() IsNot Nothing AndAlso FncViewer().Document IsNot Nothing, .Nested = True,
+                                .Run = Sub()
+                                           Dim doc = FncViewer().Document
+                                           For Each pag In doc.Pages
+                                               lstPages.Add(String.Join("|", pag.Items.Where(Function(itm) itm.Kind = 0 AndAlso itm.Text <> "").Select(Function(itm) itm.Text)))
+                                           Next
+                                           FncOpen(Of mFrmRptPrint)().Close()
+                                       End Sub}
+    End Function
+
+    Private Function FncViewer() As DataDynamics.ActiveReports.Viewer.Viewer
+        Return FncOpen(Of mFrmRptPrint)()?.Controls.OfType(Of DataDynamics.ActiveReports.Viewer.Viewer).FirstOrDefault
+    End Function
+
+    ''' <summary>A step that answers the next save dialog with strFile, or cancels it when strFile is Nothing.</summary>
+    Friend Function SaveAs(strFile As String, Optional actSeen As Action(Of Form) = Nothing) As UiStep
+        Return New UiStep With {.Wait = Function() FncFileDialog() IsNot Nothing, .Nested = True,
+                                .Run = Sub()
+                                           Dim frm As Form = FncFileDialog()
+                                           actSeen?.Invoke(frm)
+                                           Dim ctls As List(Of Control) = FncAll(frm)
+                                           If strFile Is Nothing Then
+                                               ctls.OfType(Of Button).First(Function(btn) btn.Text.Contains("Cancel")).PerformClick()
+                                           Else
+                                               ctls.OfType(Of ComboBox).First(Function(cmb) cmb.DropDownStyle = ComboBoxStyle.DropDown).Text = strFile
+                                               ctls.OfType(Of Button).First(Function(btn) btn.Text.Contains("Save")).PerformClick()
+                                           End If
+                                       End Sub}
+    End Function
+
+    Private Function FncFileDialog() As Form
+        Return Application.OpenForms.Cast(Of Form).LastOrDefault(Function(frm) FncAll(frm).OfType(Of Button).Any(Function(btn) btn.Text.Contains("Save")))
+    End Function
+
+    Private Function FncAll(ctl As Control) As List(Of Control)
+        Dim lst As New List(Of Control)
+        For Each child As Control In ctl.Controls
+            lst.Add(child)
+            lst.AddRange(FncAll(child))
+        Next
+        Return lst
+    End Function
 
 End Module
