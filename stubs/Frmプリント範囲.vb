@@ -242,8 +242,9 @@ Namespace Frmプリント範囲
         Private Sub subItem_Check(intI As Integer)
             If gudt項目Data(intI).mintFlag <> 1 Then Exit Sub
             mblnItemErr(intI) = Not FncItem_Check(intI)
-            mblnERR_On = Array.IndexOf(mblnItemErr, True) >= 0
-            CntFP.mcntFPstrMsg = If(mblnItemErr(intI), gudt項目Data(intI).mstrMemo1.Trim, "")
+            Dim intWrong As Integer = If(mblnItemErr(intI), intI, Array.IndexOf(mblnItemErr, True))
+            mblnERR_On = intWrong >= 0
+            CntFP.mcntFPstrMsg = If(mblnERR_On, gudt項目Data(intWrong).mstrMemo1.Trim, "")
             CntFP.cntsubFP_Disp(5)
         End Sub
 

@@ -89,8 +89,8 @@ Friend Module Harness
                            ' Each step runs outside the tick, so that the timer goes on ticking while
                            ' a step waits in a modal dialog.
                            AddHandler tmr.Tick, Sub()
-                                                    If queSteps.Count = 0 OrElse gFrmプリント範囲 Is Nothing OrElse Not gFrmプリント範囲.Visible OrElse
-                                                       Not queSteps.Peek.Wait() OrElse (intBusy > 0 AndAlso Not queSteps.Peek.Nested) Then Exit Sub
+                                                    If queSteps.Count = 0 OrElse Not queSteps.Peek.Wait() Then Exit Sub
+                                                    If Not queSteps.Peek.Nested AndAlso (intBusy > 0 OrElse Not gFrmプリント範囲.Visible) Then Exit Sub
                                                     Dim stpNow As UiStep = queSteps.Dequeue
                                                     intBusy += 1
                                                     Program.BeginInvoke(New MethodInvoker(
@@ -171,13 +171,14 @@ Friend Module Harness
                                                           "JANNM", "URIAGE", "HENPIN", "NYUKIN", "ZAN"}.Select(Function(col) row(col).ToString))).ToList
     End Function
 
-    ''' <summary>A step that, once the report form shows its pages, keeps their texts and closes it.</summary>
+    ''' <summary>A step that, once the report form shows its pages, keeps their texts (line by line) and closes it.</summary>
     Friend Function ReadReport(lstPages As List(Of String)) As UiStep
         Return New UiStep With {.Wait = Function() FncViewer() IsNot Nothing AndAlso FncViewer().Document IsNot Nothing, .Nested = True,
                                 .Run = Sub()
                                            Dim doc = FncViewer().Document
                                            For Each pag In doc.Pages
-                                               lstPages.Add(String.Join("|", pag.Items.Where(Function(itm) itm.Kind = 0 AndAlso itm.Text <> "").Select(Function(itm) itm.Text)))
+                                               lstPages.Add(String.Join("|", pag.Items.Where(Function(itm) itm.Kind = 0 AndAlso itm.Text <> "").
+                                                                OrderBy(Function(itm) Math.Round(itm.Y, 1)).ThenBy(Function(itm) itm.X).Select(Function(itm) itm.Text)))
                                            Next
                                            FncOpen(Of mFrmRptPrint)().Close()
                                        End Sub}
