@@ -96,7 +96,6 @@ Namespace DataDynamics.ActiveReports
     End Class
 
     Public Class Field
-        Public Property Name As String
         Public Property Value As Object
     End Class
 
@@ -104,7 +103,7 @@ Namespace DataDynamics.ActiveReports
         Private ReadOnly mdic As New Dictionary(Of String, Field)(StringComparer.OrdinalIgnoreCase)
 
         Public Sub Add(strName As String)
-            mdic(strName) = New Field With {.Name = strName}
+            mdic(strName) = New Field
         End Sub
 
         Default Public ReadOnly Property Item(strName As String) As Field
@@ -426,12 +425,6 @@ Namespace DataDynamics.ActiveReports.Viewer
                 Next
                 subShow(0)
             End Set
-        End Property
-
-        Public ReadOnly Property PageIndex As Integer
-            Get
-                Return mintPage
-            End Get
         End Property
 
         Private Sub subShow(intPage As Integer)

@@ -28,11 +28,18 @@ Public Class ReportTests
     End Sub
 
     <Fact>
-    Public Sub Display_ConditionsShowTheClosingDayInsteadOfTheDates()
+    Public Sub Display_ConditionsShowTheClosingDayAndNoClosingCustomerShowsMessage15()
         subFreshSettings()
         Dim lstPages As New List(Of String)
+        Dim strMsg As String = Nothing
         RunProgram(Ranges("0", "9999999999999", "0", "99999999", "2026/11", "20", blnAllTenpo:=False),
-                   Act(Sub() Program.gFrmプリント範囲_Out(5)), ReadReport(lstPages))
+                   Act(Sub() Program.gFrmプリント範囲_Out(5)), ReadReport(lstPages),
+                   Act(Sub() gFrmプリント範囲.txtレポートFrom.Text = "15"),
+                   Act(Sub() Program.gFrmプリント範囲_Out(5)), CloseMessage(),
+                   Act(Sub() strMsg = gFrmプリント範囲.CntFP.mcntFPstrMsg))
+        ' no customer closes on the 15th
+        Assert.Equal({"該当レコードがありません。"}, Messages)
+        Assert.Equal("該当レコードがありません。", strMsg)
         Assert.Contains("|締日|20|", lstPages(0))
         Assert.Contains("<<　前残　>>|5,000|2026/10/25|1002|31|現金入金|伝票計|0|0|3,000|2,000|10月分", lstPages(0))
         Assert.DoesNotContain("基準日付", lstPages(0))
