@@ -12,9 +12,7 @@ Namespace clsTENPO
 
         ''' <summary>Reads the name of store mintCD into mstrTENPO_Name; False when there is none.</summary>
         Public Function fncTENPO_Check() As Boolean
-            Dim objName As Object = FncFirst(mcnnMate, "SELECT tenpo_nm FROM tenpo WHERE kaisya = :k AND tenpo_cd = :c", "k", mintKAISYA, "c", mintCD)
-            mstrTENPO_Name = If(objName Is Nothing, "", CStr(objName))
-            Return objName IsNot Nothing
+            Return FncName(mstrTENPO_Name, mcnnMate, "SELECT tenpo_nm FROM tenpo WHERE kaisya = :k AND tenpo_cd = :c", "k", mintKAISYA, "c", mintCD)
         End Function
 
         ''' <summary>Fills dtb with the company's stores whose code lies in intFrom to intTo.</summary>
@@ -34,9 +32,7 @@ Namespace clsBUMON
         Public mstrBumon_Name As String = ""
 
         Public Function fncBumon_Check() As Boolean
-            Dim objName As Object = FncFirst(mcnnMate, "SELECT bumon_nm FROM bumon WHERE kaisya = :k AND bumon_cd = :c", "k", mintKaisya, "c", mintCd)
-            mstrBumon_Name = If(objName Is Nothing, "", CStr(objName))
-            Return objName IsNot Nothing
+            Return FncName(mstrBumon_Name, mcnnMate, "SELECT bumon_nm FROM bumon WHERE kaisya = :k AND bumon_cd = :c", "k", mintKaisya, "c", mintCd)
         End Function
     End Class
 End Namespace
@@ -54,10 +50,8 @@ Namespace clsSYOHN
 
         ''' <summary>Reads the product name; the store counts only under the store lock (else store 0).</summary>
         Public Function fncSyohn_Check() As Boolean
-            Dim objName As Object = FncFirst(mcnnMate, "SELECT syohn_nm FROM syohn WHERE kaisya = :k AND tenpo = :t AND jan = :c",
+            Return FncName(mstrSyohn_Name, mcnnMate, "SELECT syohn_nm FROM syohn WHERE kaisya = :k AND tenpo = :t AND jan = :c",
                                              "k", mintKaisya, "t", If(mintSyohnTenpoLock <> 0, mintTenpo, 0), "c", mlngCd)
-            mstrSyohn_Name = If(objName Is Nothing, "", CStr(objName))
-            Return objName IsNot Nothing
         End Function
     End Class
 End Namespace
@@ -89,10 +83,8 @@ Namespace clsSNAME
         End Function
 
         Public Function fncSname_Check() As Boolean
-            Dim objName As Object = FncFirst(mcnnMate, "SELECT sname_nm FROM sname WHERE kaisya = :k AND main = :m AND sub = :s",
+            Return FncName(mstrSname_Name, mcnnMate, "SELECT sname_nm FROM sname WHERE kaisya = :k AND main = :m AND sub = :s",
                                              "k", mintKaisya, "m", mintMain, "s", mlngSub)
-            mstrSname_Name = If(objName Is Nothing, "", CStr(objName))
-            Return objName IsNot Nothing
         End Function
     End Class
 End Namespace
@@ -141,9 +133,7 @@ Namespace clsKMF
         Public mstrKmf_Name As String = ""
 
         Public Function fncKmf_Check() As Boolean
-            Dim objName As Object = FncFirst(mcnnMate, "SELECT kmf_nm FROM kmf WHERE kaisya = :k AND kmf_cd = :c", "k", mintKaisya, "c", mlngCd)
-            mstrKmf_Name = If(objName Is Nothing, "", CStr(objName))
-            Return objName IsNot Nothing
+            Return FncName(mstrKmf_Name, mcnnMate, "SELECT kmf_nm FROM kmf WHERE kaisya = :k AND kmf_cd = :c", "k", mintKaisya, "c", mlngCd)
         End Function
 
         ''' <summary>

@@ -26,4 +26,11 @@ Friend Module StubDB
         End Try
     End Function
 
+    ''' <summary>Reads a master's name into strName ("" when there is none); False when there is none.</summary>
+    Friend Function FncName(ByRef strName As String, cnn As OracleConnection, strSql As String, ParamArray prms() As Object) As Boolean
+        Dim objName As Object = FncFirst(cnn, strSql, prms)
+        strName = If(objName Is Nothing, "", CStr(objName))
+        Return objName IsNot Nothing
+    End Function
+
 End Module
