@@ -343,7 +343,8 @@ Namespace DataDynamics.ActiveReports.Document
             Dim intPage As Integer = 0
             Using doc As New PrintDocument
                 If Not String.IsNullOrEmpty(strPrinter) Then doc.PrinterSettings.PrinterName = strPrinter
-                doc.DefaultPageSettings.Landscape = PageWidth > PageHeight
+                ' the layout's own size across, since Mono's Landscape flag makes CUPS turn pages after the first
+                doc.DefaultPageSettings.PaperSize = New PaperSize("Layout", CInt(PageWidth * 100), CInt(PageHeight * 100))
                 doc.OriginAtMargins = False
                 AddHandler doc.PrintPage, Sub(sender As Object, e As PrintPageEventArgs)
                                               e.Graphics.PageUnit = GraphicsUnit.Point

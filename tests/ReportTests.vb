@@ -46,21 +46,30 @@ Public Class ReportTests
     End Sub
 
     <Fact>
-    Public Sub Print_SendsThePagesToThePrinterAndCountsTheSequence()
+    Public Sub Print_SendsEveryPageWholeAndLandscapeAndCountsTheSequence()
         subFreshSettings()
         Dim strOut As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "PDF")
         Directory.CreateDirectory(strOut)
         Dim dtmStart As Date = Date.Now.AddSeconds(-1)
         Dim intSeq As Integer
-        RunProgram(Ranges("100", "100", "2026/11/01", "2026/11/30", blnAllTenpo:=False),
+        RunProgram(Ranges("100", "200", "2026/11/01", "2026/11/30"),
                    Act(Sub() Program.gFrmプリント範囲_Out(6)), Act(Sub() intSeq = gobjCommDB.mintPrintSEQ_999))
         Assert.Equal(1, intSeq)
         ' cups-pdf writes each job as a PDF file into $HOME/PDF
+        Dim strJob As String = ""
         Dim swWait As Stopwatch = Stopwatch.StartNew
-        Do Until Directory.GetFiles(strOut).Any(Function(strFile) File.GetLastWriteTime(strFile) >= dtmStart) OrElse swWait.Elapsed.TotalSeconds > 30
+        Do Until strJob.TrimEnd.EndsWith("%%EOF") OrElse swWait.Elapsed.TotalSeconds > 30
             Threading.Thread.Sleep(500)
+            Dim strFile As String = Directory.GetFiles(strOut).Where(Function(strName) File.GetLastWriteTime(strName) >= dtmStart).
+                                    OrderBy(Function(strName) File.GetLastWriteTime(strName)).LastOrDefault
+            If strFile IsNot Nothing Then strJob = Text.Encoding.GetEncoding("ISO-8859-1").GetString(File.ReadAllBytes(strFile))
         Loop
-        Assert.True(Directory.GetFiles(strOut).Any(Function(strFile) File.GetLastWriteTime(strFile) >= dtmStart), "no job reached the printer")
+        Assert.True(strJob.TrimEnd.EndsWith("%%EOF"), "no job reached the printer")
+        ' five pages, none turned, each wider than high
+        Dim mtcBoxes = Text.RegularExpressions.Regex.Matches(strJob, "/MediaBox \[0 0 ([\d.]+) ([\d.]+)\]")
+        Assert.Equal(5, mtcBoxes.Count)
+        Assert.All(mtcBoxes.Cast(Of Text.RegularExpressions.Match), Sub(mtc) Assert.True(CDbl(mtc.Groups(1).Value) > CDbl(mtc.Groups(2).Value)))
+        Assert.DoesNotContain("/Rotate 90", strJob)
         Assert.Contains("<XmlPrintNo>1</XmlPrintNo>", File.ReadAllText(SettingsFile, Text.Encoding.GetEncoding("Shift_JIS")))
     End Sub
 
