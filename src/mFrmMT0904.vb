@@ -1680,6 +1680,7 @@ Public Class mFrmMT0904
                             ' 2 for F6 immediate print, 3 for PDF.
                             gintPrintType = 1
                             gFrmAP.ShowDialog()
+                            gFrmAP.Dispose()
 
                             gFrmAP = Nothing
                         Else
@@ -1704,6 +1705,7 @@ Public Class mFrmMT0904
                         If mdecRec_Cnt > 0 Then
                             gintPrintType = 2
                             gFrmAP.ShowDialog()
+                            gFrmAP.Dispose()
 
                             gFrmAP = Nothing
                         End If
@@ -1731,6 +1733,7 @@ Public Class mFrmMT0904
                             If intStatus = 0 Then
                                 gintPrintType = 3
                                 gFrmAP.ShowDialog()
+                                gFrmAP.Dispose()
                                 gFrmAP = Nothing
                             End If
                         Else
@@ -2102,18 +2105,22 @@ Public Class mFrmMT0904
             gdtbMain.Clear()
 
             ' Per customer the order is opening balance, then slip totals, then item lines only
-            ' when the item check box is on.
+            ' when the item check box is on. A cancelled or failed step sets the count to 0 and
+            ' ends the run.
             For intKyakuIdx = 0 To gKyaku_Max - 1
 
                 .CntFP.mcntFPintPbar(1) = intKyakuIdx
                 .CntFP.cntsubFP_Disp(C_F即印刷)
 
                 Call sub前残高取得(intKyakuIdx)
+                If mdecRec_Cnt = 0 Then Exit For
 
                 Call sub伝票合計取得(intKyakuIdx)
+                If mdecRec_Cnt = 0 Then Exit For
 
                 If gblnItem = True Then
                     Call sub伝票明細取得(intKyakuIdx)
+                    If mdecRec_Cnt = 0 Then Exit For
                 End If
 
             Next
@@ -2248,15 +2255,14 @@ Public Class mFrmMT0904
             If .gblnCancel = False Then
 
                 ' A step that is not cancelled sets the count to 1, and a cancelled one sets it to
-                ' 0 through subErr_Syori. Callers therefore test the outcome of the last step, not
-                ' the number of ledger rows.
+                ' 0 through subErr_Syori, which ends the caller's run. The count tells whether the
+                ' run went through, not the number of ledger rows.
                 mdecRec_Cnt = 1
 
                 Call sub前残取得処理_1(gKyaku_Item(intI).lngKyaku)
 
             Else
-                ' Exit Sub leaves only this step. The caller carries on with the next step and the
-                ' next customer.
+                ' Exit Sub leaves this step. The caller sees the count of 0 and stops the run.
                 Call subErr_Syori()
                 Exit Sub
             End If

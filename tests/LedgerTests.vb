@@ -56,6 +56,21 @@ Public Class LedgerTests
     End Sub
 
     <Fact>
+    Public Sub CancelledStepOfTheFirstCustomer_StopsTheRunWithNoOutput()
+        subFreshSettings()
+        Dim intShown As Integer = 0
+        RunProgram(Ranges("100", "200", "2026/11/01", "2026/11/30"),
+                   Act(Sub() AddHandler gFrm買掛売掛明細.FormClosed, Sub()
+                                                                      intShown += 1
+                                                                      If intShown = 1 Then gFrm買掛売掛明細.gblnCancel = True
+                                                                  End Sub),
+                   Act(Sub() Program.gFrmプリント範囲_Out(5)), CloseMessage(), CloseMessage())
+        Assert.Equal({"エラーが発生しましたので、処理を中止してください。", "該当レコードがありません。"}, Messages)
+        Assert.Equal(1, intShown)
+        Assert.Equal(0, gdtbMain.Rows.Count)
+    End Sub
+
+    <Fact>
     Public Sub NoCustomerInRangeOrNoStoreTicked_BuildsNothing()
         subFreshSettings()
         Dim strMsg As String = Nothing
