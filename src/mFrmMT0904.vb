@@ -452,7 +452,7 @@ Public Class mFrmMT0904
             .CntFP.mcntFPcolBColor(C_F設定) = System.Drawing.Color.LightGray
             .CntFP.mcntFPcolFColor(C_F設定) = System.Drawing.Color.Black
             '
-            For i = 1 To C_クラスT
+            For i = 1 To 24
                 .Fkey(i) = .CntFP.mcntFPintF_FUNC(i)
             Next i
 
@@ -509,7 +509,7 @@ Public Class mFrmMT0904
                             ' Values 1 to 6 select the matching option of radio group 2, and
                             ' anything else selects option 6.
                             Select Case CInt(gudtCommandData(1).mstrConnand)
-                                Case C_P部門売上
+                                Case 1
                                     .gudtラジオボックス項目Data(C_ラジオ2).mblnchkNm1_Chk = True
 
                                 Case 2
@@ -924,14 +924,12 @@ Public Class mFrmMT0904
         Dim intStatus As Integer
 
         With gobjCommDB
-            ' The item constant serves only as a numeric message number here. Renumbering the item
-            ' constants changes which message is shown.
-            If .FncGET_MSG(C_委託T, C_委託T) = True Then
+            If .FncGET_MSG(26, 26) = True Then
                 gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
             End If
         End With
 
-        gFrmプリント範囲.CntFP.cntsubFP_Disp(C_F印刷)
+        gFrmプリント範囲.CntFP.cntsubFP_Disp(5)
 
         gobjCommDB.mstrCSV_Write_Title = Replace(Replace(gHeaderTitle, "　", ""), " ", "") & "ＣＳＶ書出し"
 
@@ -961,11 +959,11 @@ Public Class mFrmMT0904
                 If fncCSV_Write_Head() = True Then
                     If fncCSV_Write_Item() = True Then
                         With gobjCommDB
-                            If .FncGET_MSG(C_レポートF, C_レポートF) = True Then
+                            If .FncGET_MSG(27, 27) = True Then
                                 gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
                             End If
                         End With
-                        gFrmプリント範囲.CntFP.cntsubFP_Disp(C_F印刷)
+                        gFrmプリント範囲.CntFP.cntsubFP_Disp(5)
                         '20150821
                         gstrIniCSV_WRITE_PATHLast = gobjCommDB.mstrCSV_Write_Path
                     End If
@@ -973,31 +971,31 @@ Public Class mFrmMT0904
 
             Case 1 'ファイル名エラー
                 With gobjCommDB
-                    If .FncGET_MSG(C_担当者F, C_担当者F) = True Then
+                    If .FncGET_MSG(21, 21) = True Then
                         gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
                     End If
 
                 End With
-                gFrmプリント範囲.CntFP.cntsubFP_Disp(C_F印刷)
+                gFrmプリント範囲.CntFP.cntsubFP_Disp(5)
 
             Case 2 'ユーザーキャンセル
                 With gobjCommDB
-                    If .FncGET_MSG(C_担当者T, C_担当者T) = True Then
+                    If .FncGET_MSG(22, 22) = True Then
                         gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
                     End If
 
                 End With
-                gFrmプリント範囲.CntFP.cntsubFP_Disp(C_F印刷)
+                gFrmプリント範囲.CntFP.cntsubFP_Disp(5)
 
             Case Else
 
                 With gobjCommDB
-                    If .FncGET_MSG(C_得意先T, C_得意先T) = True Then
+                    If .FncGET_MSG(20, 20) = True Then
                         gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
                     End If
 
                 End With
-                gFrmプリント範囲.CntFP.cntsubFP_Disp(C_F印刷)
+                gFrmプリント範囲.CntFP.cntsubFP_Disp(5)
 
         End Select
     End Sub
@@ -1021,7 +1019,7 @@ Public Class mFrmMT0904
             End If
         Else
             With gobjCommDB
-                If .FncGET_MSG(C_得意先T, C_得意先T) = True Then
+                If .FncGET_MSG(20, 20) = True Then
                     MsgBox(.mstrMsg_1)
                 End If
             End With
@@ -1043,7 +1041,7 @@ Public Class mFrmMT0904
             fncCSV_Write_Title = True
         Else
             With gobjCommDB
-                If .FncGET_MSG(C_得意先T, C_得意先T) = True Then
+                If .FncGET_MSG(20, 20) = True Then
                     MsgBox(.mstrMsg_1)
                 End If
             End With
@@ -1078,7 +1076,7 @@ Public Class mFrmMT0904
 
             intRecCnt = intRecCnt + 1
             gFrmプリント範囲.CntFP.mcntFPintPbar(1) = intRecCnt
-            gFrmプリント範囲.CntFP.cntsubFP_Disp(C_F即印刷)
+            gFrmプリント範囲.CntFP.cntsubFP_Disp(6)
 
             strData = ""
             ' For store 99999 the store code is left blank and the name shows 店舗合計.
@@ -1152,7 +1150,7 @@ Public Class mFrmMT0904
             If gobjCommDB.pfcCSV_Write_Item(gstrPGMID, True, strData) = True Then
             Else
                 With gobjCommDB
-                    If .FncGET_MSG(C_得意先T, C_得意先T) = True Then
+                    If .FncGET_MSG(20, 20) = True Then
                         MsgBox(.mstrMsg_1)
                     End If
                 End With
@@ -1340,9 +1338,9 @@ Public Class mFrmMT0904
             Key(4) = 2
             Key(5) = CInt(dROW("GREGNO"))
             Key(6) = 0
-            ' When GKUBN equals 30, the value of C_レジT, the slip is keyed and named by GDKUBN
-            ' instead, so such slips group under their GDKUBN class.
-            If CInt(dROW("GKUBN")) = C_レジT Then
+            ' A payment slip (GKUBN 30) is keyed and named by its payment kind GDKUBN instead, so
+            ' such slips group under their GDKUBN class.
+            If CInt(dROW("GKUBN")) = 30 Then
                 Key(7) = CInt(dROW("GDKUBN"))
             Else
                 Key(7) = CInt(dROW("GKUBN"))
@@ -1368,7 +1366,7 @@ Public Class mFrmMT0904
             Key(4) = 2
             Key(5) = CInt(dROW("GREGNO"))
             Key(6) = 0
-            If CInt(dROW("GKUBN")) = C_レジT Then
+            If CInt(dROW("GKUBN")) = 30 Then
                 Key(7) = CInt(dROW("GDKUBN"))
             Else
                 Key(7) = CInt(dROW("GKUBN"))
@@ -1395,7 +1393,7 @@ Public Class mFrmMT0904
         NewRow("TYPE") = 2
         NewRow("SEQ") = CInt(Row("GREGNO"))
         NewRow("LINE") = 0
-        If CInt(Row("GKUBN")) = C_レジT Then
+        If CInt(Row("GKUBN")) = 30 Then
             NewRow("KUBN") = CInt(Row("GDKUBN"))
             NewRow("KUBNNM") = Fnc区分名称(CInt(Row("GDKUBN")))
 
@@ -1646,10 +1644,10 @@ Public Class mFrmMT0904
         With gFrmプリント範囲
 
             .CntFP.mcntFPintPbar(1) = 0
-            .CntFP.cntsubFP_Disp(C_F即印刷)
+            .CntFP.cntsubFP_Disp(6)
 
             .CntFP.mcntFPstrMsg = ""
-            .CntFP.cntsubFP_Disp(C_F印刷)
+            .CntFP.cntsubFP_Disp(5)
 
 
             Select Case e
@@ -1659,7 +1657,7 @@ Public Class mFrmMT0904
                     frm設定.ShowDialog()
                     frm設定 = Nothing
 
-                    .CntFP.cntsubFP_Disp(C_F終了)
+                    .CntFP.cntsubFP_Disp(1)
 
                 Case C_F終了
                     ' Takes the staff code chosen on the range form so that FormClosed writes it
@@ -1686,12 +1684,12 @@ Public Class mFrmMT0904
                         Else
                             '該当レコードがありません
                             With gobjCommDB
-                                If .FncGET_MSG(C_レジ, C_レジ) = True Then
+                                If .FncGET_MSG(15, 15) = True Then
                                     gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
                                 End If
                             End With
 
-                            gFrmプリント範囲.CntFP.cntsubFP_Disp(C_F印刷)
+                            gFrmプリント範囲.CntFP.cntsubFP_Disp(5)
 
                         End If
                     End If
@@ -1718,14 +1716,14 @@ Public Class mFrmMT0904
 
                         If mdecRec_Cnt > 0 Then
                             With gobjCommDB
-                                If .FncGET_MSG(C_レポートT, C_レポートT) = True Then
+                                If .FncGET_MSG(28, 28) = True Then
                                     gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
                                 End If
 
                             End With
 
                             'レポート作成中............
-                            gFrmプリント範囲.CntFP.cntsubFP_Disp(C_F印刷)
+                            gFrmプリント範囲.CntFP.cntsubFP_Disp(5)
 
                             intStatus = subPDFFile_Out()
 
@@ -1742,7 +1740,7 @@ Public Class mFrmMT0904
                                 gFrmプリント範囲.CntFP.mcntFPstrMsg = ""
                             End With
 
-                            .CntFP.cntsubFP_Disp(C_F印刷)
+                            .CntFP.cntsubFP_Disp(5)
                         End If
                     End If
 
@@ -1758,7 +1756,7 @@ Public Class mFrmMT0904
                         Else
 
                             .CntFP.mcntFPstrMsg = ""
-                            .CntFP.cntsubFP_Disp(C_F印刷)
+                            .CntFP.cntsubFP_Disp(5)
 
                         End If
                     End If
@@ -1812,13 +1810,13 @@ Public Class mFrmMT0904
         If gblnTenpo_Item = 0 And gblnTenpo_All = 0 Then
             With gobjCommDB
                 .mstrMsg_1 = "担当者を設定してください。"
-                If .FncGET_MSG(C_レジT, C_レジT) = True Then
+                If .FncGET_MSG(30, 30) = True Then
                     gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
                 End If
 
             End With
 
-            gFrmプリント範囲.CntFP.cntsubFP_Disp(C_F印刷)
+            gFrmプリント範囲.CntFP.cntsubFP_Disp(5)
             Fnc実行条件チェック = False
             Exit Function
         End If
@@ -2024,40 +2022,40 @@ Public Class mFrmMT0904
             Case 0 'OK
 
                 With gobjCommDB
-                    If .FncGET_MSG(C_レジF, C_レジF) = True Then
+                    If .FncGET_MSG(29, 29) = True Then
                         gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
                     End If
 
                 End With
-                gFrmプリント範囲.CntFP.cntsubFP_Disp(C_F印刷)
+                gFrmプリント範囲.CntFP.cntsubFP_Disp(5)
 
             Case 1 'ファイル名エラー
                 With gobjCommDB
-                    If .FncGET_MSG(C_担当者F, C_担当者F) = True Then
+                    If .FncGET_MSG(21, 21) = True Then
                         gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
                     End If
 
                 End With
-                gFrmプリント範囲.CntFP.cntsubFP_Disp(C_F印刷)
+                gFrmプリント範囲.CntFP.cntsubFP_Disp(5)
 
             Case 2 'ユーザーキャンセル
                 With gobjCommDB
-                    If .FncGET_MSG(C_クラスF, C_クラスF) = True Then
+                    If .FncGET_MSG(23, 23) = True Then
                         gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
                     End If
 
 
                 End With
-                gFrmプリント範囲.CntFP.cntsubFP_Disp(C_F印刷)
+                gFrmプリント範囲.CntFP.cntsubFP_Disp(5)
 
             Case Else
                 With gobjCommDB
-                    If .FncGET_MSG(C_得意先T, C_得意先T) = True Then
+                    If .FncGET_MSG(20, 20) = True Then
                         gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
                     End If
 
                 End With
-                gFrmプリント範囲.CntFP.cntsubFP_Disp(C_F印刷)
+                gFrmプリント範囲.CntFP.cntsubFP_Disp(5)
         End Select
 
 
@@ -2093,12 +2091,12 @@ Public Class mFrmMT0904
 
             End With
 
-            gFrmプリント範囲.CntFP.cntsubFP_Disp(C_F印刷)
+            gFrmプリント範囲.CntFP.cntsubFP_Disp(5)
 
             ' Progress here runs over customers, not rows.
             .CntFP.mcntFPintPbar(0) = gKyaku_Max                                              '１():最終値(最大値)          
             .CntFP.mcntFPintPbar(1) = 0
-            .CntFP.cntsubFP_Disp(C_F即印刷)
+            .CntFP.cntsubFP_Disp(6)
 
             ' Rows from the previous run must go first, because every step adds into rows found by
             ' key.
@@ -2110,7 +2108,7 @@ Public Class mFrmMT0904
             For intKyakuIdx = 0 To gKyaku_Max - 1
 
                 .CntFP.mcntFPintPbar(1) = intKyakuIdx
-                .CntFP.cntsubFP_Disp(C_F即印刷)
+                .CntFP.cntsubFP_Disp(6)
 
                 Call sub前残高取得(intKyakuIdx)
                 If mdecRec_Cnt = 0 Then Exit For
@@ -2151,14 +2149,14 @@ Public Class mFrmMT0904
 
         With gFrmプリント範囲                             'プリント範囲に判断を渡します
             .CntFP.mcntFPintPbar(1) = 0
-            .CntFP.cntsubFP_Disp(C_F即印刷)
+            .CntFP.cntsubFP_Disp(6)
 
             .CntFP.mcntFPstrMsg = ""
-            .CntFP.cntsubFP_Disp(C_F印刷)
+            .CntFP.cntsubFP_Disp(5)
 
             If mdecRec_Cnt = 0 Then
                 With gobjCommDB
-                    If .FncGET_MSG(C_レジ, C_レジ) = True Then
+                    If .FncGET_MSG(15, 15) = True Then
                         MsgBox(.mstrMsg_1)
                     End If
 
@@ -2170,7 +2168,7 @@ Public Class mFrmMT0904
                     .txt日付From.Focus()
                 End If
                 .CntFP.mcntFPintPbar(1) = 0
-                .CntFP.cntsubFP_Disp(C_F即印刷)
+                .CntFP.cntsubFP_Disp(6)
 
             End If
         End With
@@ -2464,10 +2462,10 @@ Public Class mFrmMT0904
         With gFrmプリント範囲                             'プリント範囲に判断を渡します
 
             .CntFP.mcntFPintPbar(1) = 0
-            .CntFP.cntsubFP_Disp(C_F即印刷)
+            .CntFP.cntsubFP_Disp(6)
 
             .CntFP.mcntFPstrMsg = ""
-            .CntFP.cntsubFP_Disp(C_F印刷)
+            .CntFP.cntsubFP_Disp(5)
         End With
     End Sub
 
