@@ -372,7 +372,7 @@ Public Class RptMT0904_Out
         Me.Fields.Add("ZAN")
         Me.Fields.Add("MEMO")
 
-        ' Class-level banding counter, not the local in FetchData.
+        ' Row-banding counter, restarted for the new run.
         i = 0
 
         mintPage = 0
@@ -402,13 +402,7 @@ Public Class RptMT0904_Out
     '
     '　備考：
     '---------------------------------------
-    Private Sub RptMT0904_Out2_FetchData(ByVal sender As Object, ByVal eArgs As DataDynamics.ActiveReports.ActiveReport.FetchEventArgs) Handles MyBase.FetchData
-
-        Dim strTK_Key As String
-        Dim lngClmCnt As Integer = gdtbMain.Columns.Count
-        ' This local hides the class field i, so nothing in FetchData touches the row-banding
-        ' counter.
-        Dim i As Integer = 0
+    Private Sub RptMT0904_Out_FetchData(ByVal sender As Object, ByVal eArgs As DataDynamics.ActiveReports.ActiveReport.FetchEventArgs) Handles MyBase.FetchData
 
 
         ' An empty table ends the report on the first call, and no detail prints.
@@ -451,8 +445,6 @@ Public Class RptMT0904_Out
         ' record with the previous row's values.
         Select Case intKUBN
             Case 0                          '前残
-                Dim mstr処理日付区分 As String
-
                 txtSDATE.Visible = False
                 txtDENP.Visible = False
                 txtKUBN.Visible = False

@@ -920,7 +920,6 @@ Public Class mFrmMT0904
     '/*-----------------------------------*/
     Private Sub subＣＳＶ書出処理()
 
-        Dim strFile As String
         Dim intStatus As Integer
 
         With gobjCommDB
@@ -948,7 +947,6 @@ Public Class mFrmMT0904
 
         gobjCommDB.pfcCSV_Write_Main()
 
-        strFile = gobjCommDB.mstrCSV_Write_File_Name
         intStatus = gobjCommDB.mintCSV_Write_Status
 
         ' Status from the shared file dialog: 0 means a file was chosen, 1 a file-name error, 2 a
@@ -1005,7 +1003,6 @@ Public Class mFrmMT0904
     '/*-----------------------------------*/
     Private Function fncCSV_Write_Head() As Boolean
 
-        Dim strWKhead As String
         Dim strWKNote As String
 
         strWKNote = Replace(Replace(gHeaderTitle, "　", ""), " ", "") & "(" & gstrPGMID & ")" & vbCrLf
@@ -1055,7 +1052,6 @@ Public Class mFrmMT0904
     '/*-----------------------------------*/
     Private Function fncCSV_Write_Item() As Boolean
 
-        Dim intColCnt As Integer = gdtbMain.Columns.Count
         Dim intRecCnt As Integer
         Dim strData As String
 
@@ -1638,7 +1634,7 @@ Public Class mFrmMT0904
     '/*-----------------------------------*/
     Public Sub gFrmプリント範囲_Out(ByVal e As Integer)
 
-        Dim gFrmAP As New mFrmRptPrint
+        Dim frmAP As New mFrmRptPrint
         Dim intStatus As Integer = 0
 
         With gFrmプリント範囲
@@ -1677,10 +1673,10 @@ Public Class mFrmMT0904
                             ' gintPrintType is set before the report form opens: 1 for F5 display,
                             ' 2 for F6 immediate print, 3 for PDF.
                             gintPrintType = 1
-                            gFrmAP.ShowDialog()
-                            gFrmAP.Dispose()
+                            frmAP.ShowDialog()
+                            frmAP.Dispose()
 
-                            gFrmAP = Nothing
+                            frmAP = Nothing
                         Else
                             '該当レコードがありません
                             With gobjCommDB
@@ -1702,10 +1698,10 @@ Public Class mFrmMT0904
 
                         If mdecRec_Cnt > 0 Then
                             gintPrintType = 2
-                            gFrmAP.ShowDialog()
-                            gFrmAP.Dispose()
+                            frmAP.ShowDialog()
+                            frmAP.Dispose()
 
-                            gFrmAP = Nothing
+                            frmAP = Nothing
                         End If
                     End If
 
@@ -1730,9 +1726,9 @@ Public Class mFrmMT0904
                             ' The report form opens for PDF output only when a file was chosen.
                             If intStatus = 0 Then
                                 gintPrintType = 3
-                                gFrmAP.ShowDialog()
-                                gFrmAP.Dispose()
-                                gFrmAP = Nothing
+                                frmAP.ShowDialog()
+                                frmAP.Dispose()
+                                frmAP = Nothing
                             End If
                         Else
 
@@ -1788,13 +1784,13 @@ Public Class mFrmMT0904
     Private Function Fnc実行条件チェック() As Boolean
 
         Dim intMax As Integer
-        Dim intTo As Long, intFrom As Long
+        Dim lngTo As Long, lngFrom As Long
         Dim strTName As String
 
         Fnc実行条件チェック = True
 
-        intFrom = gFrmプリント範囲.txt得意先From.Text
-        intTo = gFrmプリント範囲.txt得意先To.Text
+        lngFrom = gFrmプリント範囲.txt得意先From.Text
+        lngTo = gFrmプリント範囲.txt得意先To.Text
         strTName = Replace(gFrmプリント範囲.lbl得意先.Text, "*", "")
 
         ' Entry errors flagged on the range form stop the run before any query.
@@ -1823,7 +1819,7 @@ Public Class mFrmMT0904
 
         With gobjKmf
             .mintKaisya = gintIni会社
-            If .Fnc顧客売掛範囲取得_CCD(dtbKmf, intFrom, intTo, 0, 99) = True Then
+            If .Fnc顧客売掛範囲取得_CCD(dtbKmf, lngFrom, lngTo, 0, 99) = True Then
                 intMax = dtbKmf.Rows.Count
                 If intMax = 0 Then
                     mdecRec_Cnt = 0
@@ -1851,11 +1847,7 @@ Public Class mFrmMT0904
         Dim i As Integer
         Dim j As Integer
         Dim intNo As Integer
-        Dim strYYYYMM As String
         Dim drowKmfInf As DataRow
-
-        Dim dtmS_DATE As Date                'From(Datetime)
-        Dim dtmE_DATE As Date                'To(Datetime)
 
         ' Dates typed as yyyy/MM/dd become yyyyMMdd integers, e.g. 2024/03/15 becomes 20240315.
         intFrDATE = Replace(gFrmプリント範囲.txt日付From.Text, "/", "")
@@ -2000,7 +1992,6 @@ Public Class mFrmMT0904
     ''' </summary>
     Private Function subPDFFile_Out() As Integer
 
-        Dim strFile As String
         Dim intStatus As Integer
 
         gobjCommDB.mstrCSV_Write_Title = Replace(Replace(gHeaderTitle, "　", ""), " ", "") & "ＰＤＦ書出し"
@@ -2014,7 +2005,6 @@ Public Class mFrmMT0904
 
         gobjCommDB.pfcCSV_Write_Main()
 
-        strFile = gobjCommDB.mstrCSV_Write_File_Name
         intStatus = gobjCommDB.mintCSV_Write_Status
 
         Select Case intStatus
@@ -2205,11 +2195,7 @@ Public Class mFrmMT0904
     ''' </summary>
     Private Sub sub前残高取得(ByVal intI As Integer)
 
-        Dim frm As mFrm買掛売掛明細
-
-        frm = gFrm買掛売掛明細
-
-        With frm
+        With gFrm買掛売掛明細
             Call .subPara_new()
             .gintDataTableNo = 1                                    'dataTable_No
             .gintBaraType = 0                                       'Ｔyｐｅ
@@ -2273,7 +2259,6 @@ Public Class mFrmMT0904
     Private Sub sub前残取得処理_1(ByVal lngKyaku As Long)
         Dim intI As Integer
         Dim dROW As DataRow
-        Dim frm As mFrm買掛売掛明細
 
         With gFrm買掛売掛明細
 
@@ -2293,11 +2278,7 @@ Public Class mFrmMT0904
 
     Private Sub sub伝票合計取得(ByVal intI As Integer)
 
-        Dim frm As mFrm買掛売掛明細
-
-        frm = gFrm買掛売掛明細
-
-        With frm
+        With gFrm買掛売掛明細
             Call .subPara_new()
             .gintDataTableNo = 1                                    'dataTable_No
             .gintBaraType = 0                                       'Ｔyｐｅ
@@ -2376,11 +2357,7 @@ Public Class mFrmMT0904
 
     Private Sub sub伝票明細取得(ByVal intI As Integer)
 
-        Dim frm As mFrm買掛売掛明細
-
-        frm = gFrm買掛売掛明細
-
-        With frm
+        With gFrm買掛売掛明細
             Call .subPara_new()
             .gintDataTableNo = 1                                    'dataTable_No
             .gintBaraType = 0                                       'Ｔyｐｅ
@@ -2437,7 +2414,6 @@ Public Class mFrmMT0904
     Private Sub sub伝票明細取得処理_1(ByVal lngKyaku As Long)
         Dim intI As Integer
         Dim dROW As DataRow
-        Dim frm As mFrm買掛売掛明細
 
         With gFrm買掛売掛明細
 
