@@ -6,12 +6,8 @@ Imports System.Xml
 Imports System.Xml.XPath
 Imports System.Xml.Serialization
 
-Imports ActiveReports.DataInitialize
-Imports ActiveReports.Document
-
 Imports clsCOMMDB
 Imports clsSystm
-Imports cls共通処理
 Imports System.Text
 Imports Frm買掛売掛明細
 
