@@ -14,9 +14,6 @@ Module ModMT0904_Main
     Public gstrName As String = "NNS_MATE"                                      'プロジェクト名用
     Public gstrVER As String = ""                                               'ver
     Public gstrPGMID As String = "MT0904"                                       '本体プログラムＩＤ
-    ''' <summary>
-    ''' Created with no connection string, so one must be assigned before the connection is opened.
-    ''' </summary>
     Public mcnnMate As OracleConnection = New OracleConnection()                'DB用コネクション
     Public gobjCommDB As clsCommDB.mclsCommDB = New clsCommDB.mclsCommDB()
     Public gobjTenpo As clsTENPO.mclsTENPO = New clsTENPO.mclsTENPO()
@@ -30,10 +27,6 @@ Module ModMT0904_Main
     Public gFrmMs_Get As frmMASTER_GET.mfrmMASTER_GET = New frmMASTER_GET.mfrmMASTER_GET
     Public gFrm買掛売掛明細 As Frm買掛売掛明細.mFrm買掛売掛明細 = New Frm買掛売掛明細.mFrm買掛売掛明細
     Public gFrmプリント範囲 As Frmプリント範囲.mFrmプリント範囲 = New Frmプリント範囲.mFrmプリント範囲
-    ''' <summary>
-    ''' This is a separate instance from gobj日付管理, so state set on one is not seen through the
-    ''' other.
-    ''' </summary>
     Public g日付管理 As New cls共通.mCls日付管理
 #Region "カラーパターン"
 
@@ -65,10 +58,6 @@ Module ModMT0904_Main
     Public gdtbDbnri As New DataTable           '得意先倉庫
     Public gdtbBunri As New DataTable           '得意先分類
     Public gdtbBumon As New DataTable           '商品部門
-    ''' <summary>
-    ''' gdtbSiire, gdtbKmf and dtbKmf are three separate tables. Filling one does not fill the
-    ''' others.
-    ''' </summary>
     Public gdtbSiire As New DataTable           '仕入先
     Public gdtbMaker As New DataTable           'メーカー
     Public gdtbTanto As New DataTable           '担当者
@@ -76,19 +65,11 @@ Module ModMT0904_Main
     Public gdtbKmf As New DataTable             '仕入先
     Public gdtbClass As New DataTable           '分類ファイル
     Public dtbKmf As New DataTable              '仕入先
-    ''' <summary>
-    ''' VB arrays declare their upper bound, so (20) gives 21 entries, indexed 0 to 20. Likewise
-    ''' (12) gives 13, (50) gives 51 and (5) gives 6.
-    ''' </summary>
     Public gPara基本明細(20) As Frm買掛売掛明細.mFrm買掛売掛明細.基本項目   '帳票表示用
     Public gpara明細明細(12) As Frm買掛売掛明細.mFrm買掛売掛明細.明細項目   '帳票表示用
     Public gpara取得明細(50) As Frm買掛売掛明細.mFrm買掛売掛明細.取得項目   '帳票表示用
     Public gparaソート明細(5) As Frm買掛売掛明細.mFrm買掛売掛明細.ソート項目        '帳票表示用
 
-    ''' <summary>
-    ''' Sizes here follow the same rule: (5) gives 6 entries, (4) gives 5, (2) gives 3 and (3) gives
-    ''' 4.
-    ''' </summary>
     Public gudtCommandData(5) As Frmプリント範囲.mFrmプリント範囲.Command項目
     Public gudt帳票ヘッダー項目Data(4) As 帳票ヘッダー項目
     Public gudtチェックボックス項目Data(2) As Frmプリント範囲.mFrmプリント範囲.チェックボックス項目
@@ -100,9 +81,6 @@ Module ModMT0904_Main
 
 #Region "帳票ヘッダー項目"
 
-    ''' <summary>
-    ''' String fields start as Nothing, not "", until they are assigned.
-    ''' </summary>
     Public Structure 帳票ヘッダー項目
         Dim mstrHeaderNm1 As String     '日付
         Dim mstrHeaderNm2 As String     '店舗
@@ -180,9 +158,6 @@ Module ModMT0904_Main
     Public gintPrintType As Integer             '帳票印刷区分用
     Public gblnItemTenpo As Boolean = False     '帳票用に制御
     Public gblnAllTenpo As Boolean = False      '帳票用に制御
-    ''' <summary>
-    ''' Decimal fields start at 0 and Integer fields at 0 until they are assigned.
-    ''' </summary>
     Public Structure UriData
         Public intDate As Integer
         Public intTenpo As Integer
@@ -204,17 +179,9 @@ Module ModMT0904_Main
         Public intSime_DateE As Integer       '締め日
     End Structure
 
-    ''' <summary>
-    ''' Declared without bounds, so this stays Nothing until it is ReDim'd. Touching an element
-    ''' before that throws.
-    ''' </summary>
     Public gKyaku_Item() As Kyakudata
     Public gKyaku_Max As Integer
 
-    ''' <summary>
-    ''' These flags are separate from gblnItemTenpo and gblnAllTenpo, so setting one pair does not
-    ''' change the other.
-    ''' </summary>
     Public gblnTenpo_Item As Boolean = False     '帳票用に制御
     Public gblnTenpo_All As Boolean = False      '帳票用に制御
     Public gblnItem As Boolean = False      '帳票用に制御
@@ -314,10 +281,6 @@ Namespace My
     Partial Friend NotInheritable Class MySettings
         Inherits Global.System.Configuration.ApplicationSettingsBase
 
-        ''' <summary>
-        ''' Synchronized wraps the instance so that settings access from several threads is
-        ''' serialised.
-        ''' </summary>
         Private Shared defaultInstance As MySettings = CType(Global.System.Configuration.ApplicationSettingsBase.Synchronized(New MySettings), MySettings)
 
         Public Shared ReadOnly Property [Default]() As MySettings

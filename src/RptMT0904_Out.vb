@@ -36,10 +36,6 @@ Public Class RptMT0904_Out
     Private mRow_Main As DataRow
 #Region " ActiveReports デザイナによって生成されたコード "
 
-    ''' <summary>
-    ''' Field initializers run before InitializeReport, including the row-count snapshot in
-    ''' mintDitailMax.
-    ''' </summary>
     Public Sub New()
         MyBase.New()
         InitializeReport()
@@ -410,7 +406,6 @@ Public Class RptMT0904_Out
             eArgs.EOF = True
             Exit Sub
         End If
-        ' Kept at class level so the current row stays reachable after this handler returns.
         mRow_Main = gdtbMain.Rows(mintI)
 
         Me.Fields("TITLE").Value = gHeaderTitle
@@ -463,7 +458,6 @@ Public Class RptMT0904_Out
                 Me.Fields("KUBNNM").Value = "<<　前残　>>"
                 Me.Fields("ZAN").Value = Format(mRow_Main("ZAN"), "###,###,##0")
 
-                ' ZAN, URIAGE, HENPIN and NYUKIN must not be DBNull. CDec throws on DBNull.
                 mdecMae_Zan = CDec(mRow_Main("ZAN"))
 
 
@@ -532,7 +526,6 @@ Public Class RptMT0904_Out
 
         gcntFP.cntsubFP_Disp(6)
 
-        ' The report keeps calling FetchData until EOF is set to True at the check above.
         eArgs.EOF = False
 
     End Sub
@@ -652,8 +645,6 @@ Public Class RptMT0904_Out
                 Select Case intROOP
                     Case 1      '店舗範囲From-To
                         If .gudt項目Data(intROOP).mintFlag = 1 Then
-                            ' The count grows only for flagged items, and ReDim Preserve keeps the
-                            ' pairs already collected.
                             intKBN = intKBN + 1
                             ReDim Preserve udtFromTo(intKBN)
                             udtFromTo(intKBN).strFrom = gFrmプリント範囲.txt店舗From.Text
@@ -845,8 +836,6 @@ Public Class RptMT0904_Out
 
 
     Private Sub GrpFTK_Format(ByVal sender As Object, ByVal e As System.EventArgs) Handles GrpFTK.Format
-        ' The sums must be printed before they are cleared below. Reversing the order prints
-        ' zeros.
         txtTK_URIAGE.Text = Format(mdecSum_Uriage, "###,###,##0")                   '売上
         txtTK_HENPIN.Text = Format(mdecSum_Henpin, "###,###,##0")                   '返品
         txtTK_NYUKIN.Text = Format(mdecSum_Nyukin, "###,###,##0")                   '入金

@@ -155,9 +155,6 @@ Public Class mFrmMT0904
 
 #End Region
 
-    ''' <summary>
-    ''' Windows Forms and its common dialogs need a single-threaded apartment.
-    ''' </summary>
     <STAThread()> _
     Public Shared Sub Main()
         Application.Run(New mFrmMT0904)
@@ -883,8 +880,7 @@ Public Class mFrmMT0904
     '/*-----------------------------------------*/
     Private Sub sub各項目定義変換処理(ByVal strData() As String, ByVal intI As Integer)
 
-        ' Fields convert implicitly under Option Strict Off, so a non-numeric value in a numeric
-        ' field throws. The target slot comes from intI, not from the Key field.
+        ' The target slot comes from intI, not from the Key field.
         With gudt項目Data(intI)
             .mstrName = strData(1)
             .mintFlag = strData(2)
@@ -2119,8 +2115,6 @@ Public Class mFrmMT0904
         Dim drv As DataRowView
 
         dv = gdtbMain.DefaultView
-        ' Clone copies columns, key and defaults but no rows. Rows are imported in view order, so
-        ' the table itself is sorted, not only a view of it.
         dt = gdtbMain.Clone
         dv.Sort = strSortKey
 
@@ -2128,8 +2122,6 @@ Public Class mFrmMT0904
             dt.ImportRow(drv.Row)
         Next
         gdtbMain.Clear()
-        ' gdtbMain now refers to a new table object. A reference to the old table taken earlier
-        ' still points at the cleared one.
         gdtbMain = dt
 
 
