@@ -1,4 +1,4 @@
-''' <summary>The ledger that F5-F8 build (issue: masters and the extraction form), read from gdtbMain.</summary>
+''' <summary>The ledger that F5-F8 build, read from gdtbMain.</summary>
 Public Class LedgerTests
 
     <Fact>

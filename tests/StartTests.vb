@@ -1,4 +1,4 @@
-''' <summary>The start (issue: build and start): settings, screen definition, range screen and its entry checks.</summary>
+''' <summary>The start: settings, screen definition, range screen and its entry checks.</summary>
 Public Class StartTests
 
     <Fact>
