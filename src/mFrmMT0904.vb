@@ -1286,7 +1286,7 @@ Public Class mFrmMT0904
         NewRow("HENPIN") = 0
         NewRow("NYUKIN") = 0
         NewRow("ZAN") = 0
-        NewRow("MEMO1") = ""
+        NewRow("MEMO") = ""
         NewRow("MEMO1") = ""
         With NewRow
             ' A new row starts from zero amounts and goes through the same update as an existing
